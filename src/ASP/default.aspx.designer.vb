@@ -10,6 +10,7 @@ Namespace ASP
     <System.Runtime.CompilerServices.CompilerGlobalScope()>
     Public Class admin_highavailability_default_aspx
         Inherits Global.admin_highavailability_default
+        Implements System.Web.SessionState.IRequiresSessionState
 
         Private Shared _initialized As Boolean
         Private Shared _fileDependencies As Object
