@@ -81,6 +81,7 @@ Namespace Telerik.Web.UI
                         writer.RenderBeginTag(HtmlTextWriterTag.A)
                     Else
                         writer.AddAttribute(HtmlTextWriterAttribute.Title, item.ToolTip)
+                        writer.AddStyleAttribute(HtmlTextWriterStyle.Color, "GrayText")
                         writer.RenderBeginTag(HtmlTextWriterTag.Span)
                     End If
                     writer.WriteEncodedText(item.Text)
