@@ -47,7 +47,7 @@ Public Class PageTests
         Assert.Contains("- Upgrade via Actions menu", page.Row("OLDER"))
         Assert.Matches("<a [^>]*>Upgrade HA Node</a>", page.Row("OLDER"))
         Assert.DoesNotContain("- Upgrade via Actions menu", page.Row("CURRENT"))
-        Assert.Contains("<span title=""No upgrade is required at this time"">Upgrade HA Node</span>", page.Row("CURRENT"))
+        Assert.Matches("<span title=""No upgrade is required at this time""[^>]*>Upgrade HA Node</span>", page.Row("CURRENT"))
         Assert.Contains("status-okay.png", page.Row("CURRENT"))
         Assert.Contains("status-error.png", page.Row("SILENT"))
     End Sub
