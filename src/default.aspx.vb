@@ -50,9 +50,8 @@ Partial Public Class admin_highavailability_default
         If PageSize = "0" Then
             RadGrid1.AllowPaging = False
         ElseIf PageSize = "Save" Then
-            ' "Save" keeps the current page size and stores it as it is; "0" turns paging off and
-            ' is stored as "0".
-            PageSize = RadGrid1.PageSize
+            ' "Save" stores the grid's current paging as it is: its page size, or "0" when paging is off.
+            PageSize = If(RadGrid1.AllowPaging, RadGrid1.PageSize, 0)
         Else
             RadGrid1.AllowPaging = True
             RadGrid1.PageSize = CInt(PageSize)

@@ -108,6 +108,9 @@ Public Class PageTests
         Assert.Equal(25, page.Rows().Count)
         Assert.Equal("0", _site.Sql(StoredPageSize))
         Assert.Contains(Saved, page.Html)
+
+        visitor.ChooseGridAction(page, "Save")
+        Assert.Equal("0", _site.Sql(StoredPageSize))
     End Sub
 
     <Fact>
