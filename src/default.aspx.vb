@@ -105,19 +105,19 @@ Partial Public Class admin_highavailability_default
 
             ' Both keys must be listed in the grid's DataKeyNames, or the lookup returns Nothing
             ' and ToString throws.
-            Dim KeyValue As String = CType(CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), System.Collections.Hashtable)("HANodeID").ToString
-            Dim NodeBuildNo As String = CType(CType(e.Item, GridDataItem).OwnerTableView.DataKeyValues(e.Item.ItemIndex), System.Collections.Hashtable)("BuildNo").ToString
+            Dim KeyValue As String = item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("HANodeID").ToString
+            Dim NodeBuildNo As String = item.OwnerTableView.DataKeyValues(e.Item.ItemIndex)("BuildNo").ToString
 
             ' This is a plain string comparison, so any difference, older or newer, flags the node
             ' for upgrade.
             If NodeBuildNo <> Session("BuildNo") Then
-                CType(e.Item.FindControl("UpgradeNotifiction"), Control).Visible = True
+                e.Item.FindControl("UpgradeNotifiction").Visible = True
                 item("BuildNo").BackColor = Drawing.Color.FromArgb(255, 199, 206)
                 item("BuildNo").ForeColor = Drawing.Color.FromArgb(173, 0, 6)
-                CType(ContextMenu.FindItemByText("Upgrade HA Node"), Telerik.Web.UI.ControlItem).Enabled = True
+                ContextMenu.FindItemByText("Upgrade HA Node").Enabled = True
             Else
-                CType(ContextMenu.FindItemByText("Upgrade HA Node"), Telerik.Web.UI.ControlItem).Enabled = False
-                CType(ContextMenu.FindItemByText("Upgrade HA Node"), System.Web.UI.WebControls.WebControl).ToolTip = "No upgrade is required at this time"
+                ContextMenu.FindItemByText("Upgrade HA Node").Enabled = False
+                ContextMenu.FindItemByText("Upgrade HA Node").ToolTip = "No upgrade is required at this time"
             End If
 
             ' assign the current row's HANodeID to the context menu items, so the click event knows which node to act on
@@ -128,8 +128,8 @@ Partial Public Class admin_highavailability_default
             ' This must stay after the build check, which can enable the upgrade item, so that a
             ' passive node always ends up with both items disabled.
             If Session("PassiveNode") = True Then
-                CType(ContextMenu.FindItemByText("Delete"), Telerik.Web.UI.ControlItem).Enabled = False
-                CType(ContextMenu.FindItemByText("Upgrade HA Node"), Telerik.Web.UI.ControlItem).Enabled = False
+                ContextMenu.FindItemByText("Delete").Enabled = False
+                ContextMenu.FindItemByText("Upgrade HA Node").Enabled = False
             End If
 
         End If

@@ -64,7 +64,7 @@ Namespace Telerik.Web.UI
     End Class
 
     Public Class RadComboBoxItem
-        Inherits ControlItem
+        Inherits WebControl
 
         Private _value As String
 

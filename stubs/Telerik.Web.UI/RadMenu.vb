@@ -94,13 +94,9 @@ Namespace Telerik.Web.UI
         End Sub
     End Class
 
-    ' An item of a menu or combo box; Enabled and ToolTip are WebControl's.
-    Public Class ControlItem
-        Inherits WebControl
-    End Class
-
+    ' Enabled and ToolTip are WebControl's.
     Public Class RadMenuItem
-        Inherits ControlItem
+        Inherits WebControl
 
         Public ReadOnly Property Items As New List(Of RadMenuItem)
         Public ReadOnly Property GroupSettings As New MenuItemGroupSettings()
