@@ -121,9 +121,8 @@ Partial Public Class admin_highavailability_default
             End If
 
             ' assign the current row's HANodeID to the context menu items, so the click event knows which node to act on
-            Dim argument As String = KeyValue
-            ContextMenu.FindItemByText("Delete").Value = argument
-            ContextMenu.FindItemByText("Upgrade HA Node").Value = argument
+            ContextMenu.FindItemByText("Delete").Value = KeyValue
+            ContextMenu.FindItemByText("Upgrade HA Node").Value = KeyValue
 
             ' This must stay after the build check, which can enable the upgrade item, so that a
             ' passive node always ends up with both items disabled.
