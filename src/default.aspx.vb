@@ -70,15 +70,15 @@ Partial Public Class admin_highavailability_default
         GridActionsComboBox.SelectedValue = "Grid Layout Actions..."
 
         ' lets display a message to the user just for a visual indication that the save has worked
-        Dim sb As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
+        Dim script As String = "displayPopupMessage('Grid Settings Successfully Saved.');"
 
         ' Registering under the same type and key means only one popup script per request.
-        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", sb.ToString, True)
+        ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
     End Sub
 
     Protected Sub RadMenu1_ItemClick(ByVal sender As Object, ByVal e As Telerik.Web.UI.RadMenuEventArgs)
         ' The menu value holds only the HANodeID, so Argument(0) is the whole value.
-        Dim Argument As String() = e.Item.Value.ToString.Split("¿"c)
+        Dim Argument As String() = e.Item.Value.Split("¿"c)
 
         Select Case e.Item.Text
 
@@ -89,8 +89,8 @@ Partial Public Class admin_highavailability_default
                 HighAvailability.DeleteHANode(Argument(0))
                 RadGrid1.Rebind()
 
-                Dim sb As String = "displayPopupMessage('HA Node Successfully Deleted');"
-                ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", sb.ToString, True)
+                Dim script As String = "displayPopupMessage('HA Node Successfully Deleted');"
+                ScriptManager.RegisterStartupScript(Me, Me.GetType(), "runJavaScript", script, True)
 
         End Select
 
